@@ -1,0 +1,11 @@
+Imports System.IO.Ports
+
+Partial Public Class Info
+
+    Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
+        Dim fb As New Process()
+        ' On .NET Framework this opens the URL in the default browser.
+        fb.StartInfo.FileName = "http://www.beispiel-sicherheit.example"
+        fb.Start()
+    End Sub
+End Class
