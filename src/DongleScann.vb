@@ -78,6 +78,24 @@ Module DongleScann
             ks05 = Trim(Zufall.ToString("x"))
         End Sub
 
+        ''' <summary>
+        ''' Sends the dongle check to the next of the Anzahl adapters in Prolific_USB. Its answer
+        ''' reaches Dongle_Pruefen_0x68, which calls this again for the adapter after it.
+        ''' </summary>
+        Public Sub Adapter_pruefen(ByVal Anzahl As Integer)
+            If USBcnt < Anzahl Then
+                SerialPort1_Schliessen()
+                Comport_Init(Prolific_USB(USBcnt))
+                USBcnt += 1
+                SerialPort1_Oeffnen()
+                ' Gives 02 04 00 EF.
+                SerData.Paketlaenge = 4
+                SerData.SteuerByte = STB.Dongle_pruefen
+                SerData.TxD_Vorbereiten("STANDARD")
+                TxD_Data(Enumerated.Type.TXD_TYPE_BYTE, SerData.B_TxD_LAE, "")
+            End If
+        End Sub
+
         Public ReadOnly Property Key_01() As String
             Get
                 Return ks01

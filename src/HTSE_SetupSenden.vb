@@ -33,6 +33,17 @@ Module HTSE_SetupSenden
             End Set
         End Property
 
+        ''' <summary>
+        ''' Sends the telegram that takes the admin right back and clears it here as well.
+        ''' </summary>
+        Public Sub AdminAbmelden()
+            SerData.Paketlaenge = 4
+            SerData.SteuerByte = STB.Adminrecht_ruecksetzen
+            SerData.TxD_Vorbereiten("STANDARD")
+            TxD_Data(Enumerated.Type.TXD_TYPE_BYTE, SerData.B_TxD_LAE, "")
+            AdmRecht = False
+        End Sub
+
         Public Function WakeupSenden() As Byte
             Dim tstG As Byte
 

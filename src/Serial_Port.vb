@@ -314,3 +314,14 @@ Module Serial_Port
 
 
 End Module
+
+''' <summary>
+''' Kinds of sending that TxD_Data(TxD_Type, ...) takes.
+''' </summary>
+Public Class Enumerated
+    Public Enum [Type] As Integer
+        TXD_TYPE_BYTE = 0
+        TXD_TYPE_STRING = 1
+        TXD_TYPE_BLÖCKE = 2
+    End Enum
+End Class

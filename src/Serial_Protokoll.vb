@@ -350,6 +350,19 @@ Module Serial_Protokoll
 
     End Enum
     '%%%%%%%%%%%%% Telegram Aufbau%%%%%%%%%%%%%%%%%%%%%%
+    '%%%%%%%%%%%%% Puffergrenzen %%%%%%%%%%%%%%%%%%%%%%
+    Public Enum SInt As Integer
+
+        ''' <summary>
+        ''' Upper bounds of the SerialData arrays.
+        ''' </summary>
+        Max_Telegr_Lae = TxD_Buff_Lae
+        SN_Gr_Dif = 4
+        Adr_6byte = 6
+        SECRET_LAE = 33
+
+    End Enum
+    '%%%%%%%%%%%%% Puffergrenzen %%%%%%%%%%%%%%%%%%%%%%
     Public Enum Antwz As Integer
         ''' <summary>
         ''' Values are milliseconds.
@@ -385,6 +398,18 @@ Module Serial_Protokoll
             Else
                 AdminCheckOutthread.Suspend()
             End If
+
+        End Sub
+
+        ''' <summary>
+        ''' Called by Form_main.Timer2 once RxD_Save has taken a frame with a matching CRC.
+        ''' </summary>
+        Public Sub Empfang_Auswerten()
+
+            Select Case SerData.Empf_Steuerbyte
+                Case STB.Dongle_pruefen
+                    Dongle_Pruefen_0x68()
+            End Select
 
         End Sub
 

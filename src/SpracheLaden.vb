@@ -82,7 +82,7 @@ Module SpracheLaden
 
                 Case "ENGLISH"
                     Dim USER_FILE As System.IO.FileInfo
-                    USER_FILE = New System.IO.FileInfo(str_Dir & "\TSE_SYSTEM_ENGLISH.DAT")
+                    USER_FILE = New System.IO.FileInfo(str_Dir & "\TSE_SYSTEM_English.DAT")
                     Try
                         If USER_FILE.Exists Then
                             srFm = New IO.StreamReader(str_Dir & "\TSE_SYSTEM_English.DAT", System.Text.Encoding.Default, False)
