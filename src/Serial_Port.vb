@@ -211,7 +211,6 @@ Module Serial_Port
                     ' Both buffers are emptied before Close so no stale bytes stay queued.
                     .DiscardInBuffer()
                     .DiscardOutBuffer()
-                    .ReadExisting()
                     .Close()
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, "Schließen SerialPort1 fehlgeschlagen")
