@@ -6,12 +6,10 @@ set -eu
 cd "$(dirname "$0")"
 if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a -s "-screen 0 1024x768x24" bash "$0" "$@"; fi
 dotnet build -v q -nologo src/SydeZa.vbproj >/dev/null
-dotnet build -v q -nologo stubs/dongle/Dongle.vbproj >/dev/null
-mkdir -p stubs/bin
-gcc -shared -fPIC -O2 -o stubs/bin/libadvapi32.so stubs/registry/advapi32.c
-gcc -shared -fPIC -O2 -o stubs/bin/libmodemlines.so stubs/pty/modemlines.c -ldl
+bash stubs/build.sh
 far=$(mktemp -u /tmp/sydeza-dongle.XXXXXX)
 socat pty,raw,echo=0,link=/dev/ttyUSB0 pty,raw,echo=0,link="$far" & socat=$!
+dongle=
 trap 'kill $socat $dongle 2>/dev/null' EXIT
 while [ ! -e "$far" ] || [ ! -e /dev/ttyUSB0 ]; do sleep 0.1; done
 [ $# -eq 4 ] || set -- 12.34.56.78 1.2 0 4
