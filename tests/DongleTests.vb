@@ -7,10 +7,12 @@ Public Class DongleTests
     End Function
 
     ''' <summary>
-    ''' Starts a dongle stand-in behind a socat pty linked to port.
+    ''' Starts a dongle stand-in behind a socat pty linked to port, in place of a link that a
+    ''' killed socat left.
     ''' </summary>
     Private Shared Sub StartDongle(ByVal port As String, ByVal numbers As String, ByVal running As List(Of Process))
         Dim far As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        File.Delete(port)
         running.Add(Run("socat", "pty,raw,echo=0,link=" & port & " pty,raw,echo=0,link=" & far))
         Dim waited As Stopwatch = Stopwatch.StartNew()
         Do Until File.Exists(far) AndAlso File.Exists(port) OrElse waited.ElapsedMilliseconds > 5000
