@@ -27,13 +27,18 @@ static const char *root_names[] = {"HKEY_CLASSES_ROOT", "HKEY_CURRENT_USER",
 static char **keys; /* keys[h - 1] is the folder of open handle h, NULL when free */
 static int key_count;
 
+/* A predefined key (HKEY_CLASSES_ROOT + n) is root n. */
+static int is_root(int hkey)
+{
+    return (unsigned int)hkey - 0x80000000u < sizeof root_names / sizeof *root_names;
+}
+
 /* The folder of a handle: a root key's under SYDEZA_REGISTRY, or an open key's. */
 static int key_path(int hkey, char *out, size_t size)
 {
-    unsigned int root = (unsigned int)hkey - 0x80000000u;
-    if (root < sizeof root_names / sizeof *root_names) {
+    if (is_root(hkey)) {
         const char *base = getenv("SYDEZA_REGISTRY");
-        snprintf(out, size, "%s/%s", base ? base : ".", root_names[root]);
+        snprintf(out, size, "%s/%s", base ? base : ".", root_names[(unsigned int)hkey - 0x80000000u]);
         return 1;
     }
     if (hkey < 1 || hkey > key_count || !keys[hkey - 1])
@@ -71,7 +76,7 @@ int RegOpenKeyA(int hkey, const char *subkey, int *result)
 
 int RegCloseKey(int hkey)
 {
-    if ((unsigned int)hkey - 0x80000000u < sizeof root_names / sizeof *root_names)
+    if (is_root(hkey))
         return ERROR_SUCCESS;
     if (hkey < 1 || hkey > key_count || !keys[hkey - 1])
         return ERROR_INVALID_HANDLE;
