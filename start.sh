@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Builds SydeZa and its stand-ins, then starts it against the dongle stand-in on a socat pty
-# (/dev/ttyUSB0) and the registry stand-in's tree, which names that port.
+# (/dev/ttyUSB0) and the registry stand-in's tree, which names that port; Info's web link goes
+# through xdg-open to the browser stand-in.
 # Usage: bash start.sh [serial version type software]   (default: 12.34.56.78 1.2 0 4)
 set -eu
 cd "$(dirname "$0")"
@@ -15,4 +16,4 @@ while [ ! -e "$far" ] || [ ! -e /dev/ttyUSB0 ]; do sleep 0.1; done
 [ $# -eq 4 ] || set -- 12.34.56.78 1.2 0 4
 mono stubs/dongle/bin/Debug/net48/Dongle.exe "$far" "$@" & dongle=$!
 MONO_IOMAP=all SYDEZA_REGISTRY="$PWD/stubs/registry/tree" LD_LIBRARY_PATH="$PWD/stubs/bin" \
-  LD_PRELOAD="$PWD/stubs/bin/libmodemlines.so" mono src/bin/Debug/net48/SydeZa.exe
+  BROWSER="$PWD/stubs/browser/browser.sh" LD_PRELOAD="$PWD/stubs/bin/libmodemlines.so" mono src/bin/Debug/net48/SydeZa.exe
