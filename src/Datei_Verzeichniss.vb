@@ -131,9 +131,9 @@ Module Datei_Verzeichniss
             If OBJ_ProjVerz.Verzeichniss <> Nothing Then
                 str_Dir = OBJ_ProjVerz.Verzeichniss
                 Try
-                    ' Encoding.Default is the system ANSI code page. False turns off
+                    ' Read as UTF-8, the encoding InitSchreiben writes. False turns off
                     ' byte-order-mark detection.
-                    srFm = New IO.StreamReader(str_Dir & "\DAT\FS_2008DINIT.BWINIT", System.Text.Encoding.Default, False)
+                    srFm = New IO.StreamReader(str_Dir & "\DAT\FS_2008DINIT.BWINIT", System.Text.Encoding.UTF8, False)
                 Catch e As Exception
                     MessageBox.Show("ERROR : " & e.Message)
                     Exit Sub

@@ -124,6 +124,7 @@ Module Registry
                 Exit Do
             End If
         Loop
+        lRetChk = RegCloseKey(hTempKey)
 
 
     End Sub

@@ -282,7 +282,7 @@ Module Serial_Port
             Try
 
                 .BaseStream.Write(SerData.B_TxD_Data, 0, SerData.B_TxD_LAE)
-                .DiscardOutBuffer()
+                .BaseStream.Flush()
 
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Serialport Transmitt_ERROR ")

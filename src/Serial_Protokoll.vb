@@ -267,7 +267,7 @@ Module Serial_Protokoll
                     B_TxD_Buffer(Prtkl.Pos_Res_1) = 0
                     B_TxD_Buffer(Prtkl.Pos_Res_2) = 0
 
-                    crcLaeng = B_LAE + CRC_Lae
+                    crcLaeng = B_LAE - CRC_Lae
                     B_TxD_Buffer(crcLaeng) = TxD_CRC(B_LAE - 2)
 
                 Case "STANDARD"

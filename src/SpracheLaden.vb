@@ -72,6 +72,7 @@ Module SpracheLaden
                     USER_FILE = New System.IO.FileInfo(str_Dir & "\TSE_SYSTEM_Deutsch.DAT")
                     Try
                         If USER_FILE.Exists Then
+                            srFm.Close()
                             srFm = New IO.StreamReader(str_Dir & "\TSE_SYSTEM_Deutsch.DAT", System.Text.Encoding.Default, False)
                         Else
                             MsgBox("File:TSE_SYSTEM_Deutsch.DAT" & vbCr & "NOT FOUND ERROR Nr.: 000002", MsgBoxStyle.Information)
@@ -85,6 +86,7 @@ Module SpracheLaden
                     USER_FILE = New System.IO.FileInfo(str_Dir & "\TSE_SYSTEM_English.DAT")
                     Try
                         If USER_FILE.Exists Then
+                            srFm.Close()
                             srFm = New IO.StreamReader(str_Dir & "\TSE_SYSTEM_English.DAT", System.Text.Encoding.Default, False)
                         Else
                             MsgBox("File:TSE_SYSTEM_English.DAT" & vbCr & "NOT FOUND ERROR Nr.: 000002", MsgBoxStyle.Information)
@@ -98,6 +100,7 @@ Module SpracheLaden
                     USER_FILE = New System.IO.FileInfo(str_Dir & "\TSE_SYSTEM_Francais.DAT")
                     Try
                         If USER_FILE.Exists Then
+                            srFm.Close()
                             srFm = New IO.StreamReader(str_Dir & "\TSE_SYSTEM_Francais.DAT", System.Text.Encoding.Default, False)
                         Else
                             MsgBox("File:TSE_SYSTEM_Francais.DAT" & vbCr & "NOT FOUND ERROR Nr.: 000002", MsgBoxStyle.Information)
@@ -112,6 +115,7 @@ Module SpracheLaden
                     USER_FILE = New System.IO.FileInfo(str_Dir & "\TSE_SYSTEM_Nederlands.DAT")
                     Try
                         If USER_FILE.Exists Then
+                            srFm.Close()
                             srFm = New IO.StreamReader(str_Dir & "\TSE_SYSTEM_Nederlands.DAT", System.Text.Encoding.Default, False)
                         Else
                             MsgBox("File:TSE_SYSTEM_Nederlands.DAT" & vbCr & "NOT FOUND ERROR Nr.: 000002", MsgBoxStyle.Information)
@@ -125,6 +129,7 @@ Module SpracheLaden
                     USER_FILE = New System.IO.FileInfo(str_Dir & "\TSE_SYSTEM_Deutsch.DAT")
                     Try
                         If USER_FILE.Exists Then
+                            srFm.Close()
                             srFm = New IO.StreamReader(str_Dir & "\TSE_SYSTEM_Deutsch.DAT", System.Text.Encoding.Default, False)
                         Else
                             MsgBox("File:TSE_SYSTEM_Deutsch.DAT" & vbCr & "NOT FOUND ERROR Nr.: 000002", MsgBoxStyle.Information)
