@@ -192,21 +192,16 @@ Module Serial_Protokoll
         Private Function TxD_CRC(ByVal PaketLaenge As Byte) As Byte
 
             Dim Berechn_CRC As Integer = 0
-            Dim Plaenge As Byte
-            Dim XOR_Data As Byte
             Dim CRC_EndData As Byte
 
-            Plaenge = PaketLaenge
-
-            For TDT As Byte = 0 To Plaenge
+            For TDT As Byte = 0 To PaketLaenge
                 Berechn_CRC *= 2
                 If Berechn_CRC > 255 Then Berechn_CRC -= 255
                 Berechn_CRC += B_TxD_Buffer(TDT)
                 If Berechn_CRC > 255 Then Berechn_CRC -= 255
             Next
 
-            XOR_Data = CByte(Berechn_CRC)
-            CRC_EndData = CByte(255 - XOR_Data)
+            CRC_EndData = CByte(255 - Berechn_CRC)
             If CRC_EndData = 2 Then CRC_EndData = 253
             TxD_CRC = CRC_EndData
 
@@ -220,21 +215,16 @@ Module Serial_Protokoll
         Public Function RxD_CRC(ByVal PaketLaenge As Byte) As Byte
 
             Dim Berechn_CRC As Integer = 0
-            Dim Plaenge As Byte
-            Dim XOR_Data As Byte
             Dim CRC_EndData As Byte
 
-            Plaenge = PaketLaenge
-
-            For RDT As Byte = 0 To Plaenge
+            For RDT As Byte = 0 To PaketLaenge
                 Berechn_CRC *= 2
                 If Berechn_CRC > 255 Then Berechn_CRC -= 255
                 Berechn_CRC += B_RxD_Buffer(RDT)
                 If Berechn_CRC > 255 Then Berechn_CRC -= 255
             Next
 
-            XOR_Data = CByte(Berechn_CRC)
-            CRC_EndData = CByte(255 - XOR_Data)
+            CRC_EndData = CByte(255 - Berechn_CRC)
             If CRC_EndData = 2 Then CRC_EndData = 253
             RxD_CRC = CRC_EndData
 
@@ -245,8 +235,6 @@ Module Serial_Protokoll
         ''' B_LAE - 2 does not fit the Byte parameter and the conversion throws.
         ''' </summary>
         Public Sub TxD_Vorbereiten(ByVal Variante As String)
-
-            Dim crcLaeng, BufLaeng As Integer
 
             Array.Clear(B_TxD_Data, 0, SInt.Max_Telegr_Lae - 1)
 
@@ -267,14 +255,12 @@ Module Serial_Protokoll
                     B_TxD_Buffer(Prtkl.Pos_Res_1) = 0
                     B_TxD_Buffer(Prtkl.Pos_Res_2) = 0
 
-                    crcLaeng = B_LAE - CRC_Lae
-                    B_TxD_Buffer(crcLaeng) = TxD_CRC(B_LAE - 2)
+                    B_TxD_Buffer(B_LAE - CRC_Lae) = TxD_CRC(B_LAE - 2)
 
                 Case "STANDARD"
-                    ' STANDARD puts the CRC at the last counted position, B_LAE - 1, right after
-                    ' the bytes it covers.
-                    crcLaeng = B_LAE - 1
-                    B_TxD_Buffer(crcLaeng) = TxD_CRC(B_LAE - 2)
+                    ' STANDARD puts the CRC at the last counted position, B_LAE - CRC_Lae, right
+                    ' after the bytes it covers.
+                    B_TxD_Buffer(B_LAE - CRC_Lae) = TxD_CRC(B_LAE - 2)
 
             End Select
 
@@ -285,7 +271,7 @@ Module Serial_Protokoll
             ' carries a bare STX. Example: 02 06 02 becomes 02 06 02 00. Each stuffed byte adds
             ' one to B_TxD_LAE, and the result must still fit B_TxD_Data.
             For t As Integer = 0 To B_LAE + CRC_Lae
-                If t > 1 And B_TxD_Buffer(t) = STX Then
+                If t > Prtkl.Pos_Laenge And B_TxD_Buffer(t) = STX Then
                     B_TxD_Data(BufIndex) = B_TxD_Buffer(t)
                     BufIndex += 1
                     B_TxD_Data(BufIndex) = 0
@@ -415,29 +401,17 @@ Module Serial_Protokoll
 
         Private Function DatConvert(ByVal Bdat As Byte) As String
 
-            Dim str_Dat As String
-
             ' Both 0 and 10 give "0". Any other value gives its decimal text, e.g. 7 gives "7" and
             ' 11 gives "11".
             If (Bdat = 0 Or Bdat = 10) Then
                 DatConvert = Convert.ToString(0)
             Else
-                str_Dat = Convert.ToString(Bdat)
-                DatConvert = str_Dat
+                DatConvert = Convert.ToString(Bdat)
             End If
 
         End Function
 
         Private Sub Dongle_Pruefen_0x68()
-
-            Dim Ber_CRC, Empf_CRC, Temp_Byte As Byte
-            Dim str_Data_3 As String
-            Dim RSAstr As String = ""
-
-
-            Dim UsbDevDat(14) As String
-            Dim RxdPort(6) As String
-
 
             ' In a 24-byte frame the CRC is at index 23, and the adapter data sits at indexes 15
             ' to 22.
@@ -479,8 +453,6 @@ Module Serial_Protokoll
 
                 Form_main.ListBox1.Items.Add("===========================================")
 
-                Dim Port As Double
-
                 ' USBcnt must be at least 1, otherwise index -1 throws.
                 USB(USBcnt - 1).Sn = 1
                 USB(USBcnt - 1).Sn0 = 2
@@ -488,8 +460,7 @@ Module Serial_Protokoll
                 USB(USBcnt - 1).Sn2 = 4
                 USB(USBcnt - 1).Sn3 = 5
 
-                Port = 6
-                USB(USBcnt - 1).Hd = Port
+                USB(USBcnt - 1).Hd = 6
 
 
                 USB(USBcnt - 1).Ch = True
