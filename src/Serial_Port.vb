@@ -3,8 +3,6 @@ Option Explicit On
 
 Imports System.IO.Ports
 Imports System.Text
-Imports SydeZa.Serial_Protokoll
-Imports SydeZa.Serial_Port
 ''' <summary>
 ''' The receiver state machine in RxD_Save and stx_kontrolle works on REC and writes the received
 ''' frame to SerData.RxD_Buffer.
@@ -13,8 +11,8 @@ Module Serial_Port
 
     Public COM_PORT As String = "COM12"
 
-    Public RxD_Buffer(120) As Byte
-    Public TxD_Buffer(120) As Byte
+    Public RxD_Buffer(RxD_Buff_Lae) As Byte
+    Public TxD_Buffer(TxD_Buff_Lae) As Byte
 
     Public str_PortListe() As String
     Public Pufferstring As String
@@ -227,9 +225,7 @@ Module Serial_Port
     Public Function TxD_Data(ByVal TxD_Type As Integer, _
                     ByRef TxD_Length As Byte, ByVal str_Befehl As String) As Byte
 
-        Dim TXD_ERROR As Byte = 0
-
-        Dim Ascend As Encoding = New ASCIIEncoding()
+        Dim Ascii As Encoding = New ASCIIEncoding()
 
         With Form_main.SerialPort1
             Try
@@ -247,7 +243,7 @@ Module Serial_Port
                         ' Replaces the module buffer with the ASCII bytes of str_Befehl. If
                         ' TxD_Length exceeds the string length, Write throws and the catch shows
                         ' the error.
-                        TxD_Buffer = Ascend.GetBytes(str_Befehl)
+                        TxD_Buffer = Ascii.GetBytes(str_Befehl)
                         .BaseStream.Write(TxD_Buffer, 0, TxD_Length)
 
                     Case Enumerated.Type.TXD_TYPE_BLÖCKE
@@ -275,8 +271,6 @@ Module Serial_Port
     ''' Sends B_TxD_LAE bytes of the prepared, stuffed frame.
     ''' </summary>
     Public Function TxD_Data() As Byte
-
-        Dim TXD_ERROR As Byte = 0
 
         With Form_main.SerialPort1
             Try
