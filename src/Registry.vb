@@ -22,9 +22,9 @@ Module Registry
     Public Const KEY_ENUMERATE_SUB_KEYS As Short = &H8
     Public Const KEY_NOTIFY As Short = &H10
     Public Const KEY_CREATE_LINK As Short = &H20
-    Public Const KEY_READ As Single = (READ_CONTROL Or KEY_QUERY_VALUE Or KEY_ENUMERATE_SUB_KEYS Or KEY_NOTIFY)
+    Public Const KEY_READ As Integer = (READ_CONTROL Or KEY_QUERY_VALUE Or KEY_ENUMERATE_SUB_KEYS Or KEY_NOTIFY)
     Public Const KEY_EXECUTE As Integer = (READ_CONTROL Or KEY_QUERY_VALUE Or KEY_ENUMERATE_SUB_KEYS Or KEY_NOTIFY)
-    Public Const KEY_WRITE As Decimal = (READ_CONTROL Or KEY_SET_VALUE Or KEY_CREATE_SUB_KEY)
+    Public Const KEY_WRITE As Integer = (READ_CONTROL Or KEY_SET_VALUE Or KEY_CREATE_SUB_KEY)
     Public Const KEY_ALL_ACCESS As Short = 63 'The read/write flag is a combination of various read/write flags.'
 
     ''' <summary>
@@ -47,10 +47,10 @@ Module Registry
     Public USB_Number As Integer
 
     ''' <summary>
-    ''' Returns Default_Renamed unless the value exists and is REG_SZ. Any other value type also
+    ''' Returns strDefault unless the value exists and is REG_SZ. Any other value type also
     ''' yields the default.
     ''' </summary>
-    Public Function GetSettingString(ByRef hKey As Integer, ByRef strPath As String, ByRef strValue As String, Optional ByRef Default_Renamed As String = "") As String
+    Public Function GetSettingString(ByRef hKey As Integer, ByRef strPath As String, ByRef strValue As String, Optional ByRef strDefault As String = "") As String
         Dim sBuffer As String
         Dim lDataBufferSize As Integer
         Dim intZeroPos As Short
@@ -58,22 +58,22 @@ Module Registry
         Dim hTempKey As Integer
         Dim Ret_val As Integer
 
-        If Not IsNothing(Default_Renamed) Then
-            GetSettingString = Default_Renamed
+        If Not IsNothing(strDefault) Then
+            GetSettingString = strDefault
         Else
             GetSettingString = ""
         End If
 
         Ret_val = RegOpenKey(hKey, strPath, hTempKey)
         ' The first call passes no buffer and only fills in the type and the size in bytes.
-        Ret_val = RegQueryValueEx(hTempKey, strValue, CInt(0), lValueType, CStr(0), lDataBufferSize)
+        Ret_val = RegQueryValueEx(hTempKey, strValue, 0, lValueType, CStr(0), lDataBufferSize)
 
         If Ret_val = ERROR_SUCCESS Or Ret_val = 234 Then
             If lValueType = REG_SZ Then
                 ' The buffer is padded with spaces to the reported size. The second call
                 ' overwrites it with the text and its terminating Chr(0).
                 sBuffer = New String(" ", lDataBufferSize)
-                Ret_val = RegQueryValueEx(hTempKey, strValue, 0&, 0, sBuffer, lDataBufferSize)
+                Ret_val = RegQueryValueEx(hTempKey, strValue, 0, 0, sBuffer, lDataBufferSize)
                 ' The text ends at the first Chr(0). Without one, the whole buffer, padding
                 ' included, is returned.
                 intZeroPos = InStr(sBuffer, Chr(0))
@@ -137,7 +137,7 @@ Module Registry
     Public Sub TEST_USB_PORT()
         Dim i As Integer
         Dim k As Long
-        Dim j As Boolean
+        Dim PortGefunden As Boolean
         Dim USB_Serial As String
 
         USB_PORT = ""
@@ -150,7 +150,7 @@ Module Registry
         GetAllKeys(HKEY_LOCAL_MACHINE, "SYSTEM\CurrentControlSet\Enum\USB\Vid_067b&Pid_2303")
 
         k = 0
-        j = False
+        PortGefunden = False
         Do
             ' i starts at 0. Str(0) gives " 0" with a sign space, and Trim turns it into the value
             ' name "0".
@@ -170,7 +170,7 @@ Module Registry
                         USB_PORT_Nr = Right(USB_PORT, Len(USB_PORT) - 3)
                         Prolific_USB(k) = Trim(USB_PORT)
                         k = k + 1
-                        j = True
+                        PortGefunden = True
                     End If
                 Next
             End If
@@ -178,7 +178,7 @@ Module Registry
             i = i + 1
         Loop
         ' USB_Number stays 0 when no port matched, because it was reset at the start.
-        If j = True Then
+        If PortGefunden Then
             USB_Number = k
         End If
     End Sub
