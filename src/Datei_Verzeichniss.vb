@@ -9,7 +9,6 @@ Module Datei_Verzeichniss
     ''' </summary>
     Public Class Projektverzeichniss
         Private str_Path As String = Nothing
-        Private ExEname, ExDir As String
 
         Public ReadOnly Property Verzeichniss() As String
             Get
@@ -20,8 +19,7 @@ Module Datei_Verzeichniss
         Public Sub Verzeichniss_ermitteln()
             ' Location is the full path of the assembly file. GetDirectoryName removes the file
             ' name, so callers can append "\DAT\..." directly.
-            ExEname = System.Reflection.Assembly.GetExecutingAssembly().Location
-            str_Path = System.IO.Path.GetDirectoryName(ExEname)
+            str_Path = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
         End Sub
     End Class
     '--------------------------------------------
@@ -123,7 +121,6 @@ Module Datei_Verzeichniss
 
         Public Sub InitLaden()
             Dim str_Dir As String
-            Dim readString As String
             Dim srFm As IO.StreamReader
 
             ' VB compares a string with Nothing as with "", so an empty path also takes the error
@@ -145,39 +142,29 @@ Module Datei_Verzeichniss
 
             ' ReadLine returns Nothing at end of file, so a short file leaves later fields Nothing
             ' instead of raising an error.
-            readString = srFm.ReadLine()
-            Me.str_DatVersion = readString
+            Me.str_DatVersion = srFm.ReadLine()
 
-            readString = srFm.ReadLine()
-            Me.str_Erstellt = readString
+            Me.str_Erstellt = srFm.ReadLine()
 
-            readString = srFm.ReadLine()
-            Me.str_letzteaenderung = readString
+            Me.str_letzteaenderung = srFm.ReadLine()
 
-            readString = srFm.ReadLine()
-            Me.str_AnzROW = readString
+            Me.str_AnzROW = srFm.ReadLine()
 
             ' Only "VERS_0x0001" has a known layout. Any other version shows error 0x0001/001 and
             ' leaves the last six fields unchanged.
             Select Case Me.str_DatVersion
                 Case "VERS_0x0001" '-------------------------------------------------------------------------------
-                    readString = srFm.ReadLine()
-                    Me.str_Sprache = readString
+                    Me.str_Sprache = srFm.ReadLine()
 
-                    readString = srFm.ReadLine()
-                    Me.str_Funkkanal = readString
+                    Me.str_Funkkanal = srFm.ReadLine()
 
-                    readString = srFm.ReadLine()
-                    Me.str_DongleCom = readString
+                    Me.str_DongleCom = srFm.ReadLine()
 
-                    readString = srFm.ReadLine()
-                    Me.str_AutoScann = readString
+                    Me.str_AutoScann = srFm.ReadLine()
 
-                    readString = srFm.ReadLine()
-                    Me.str_UsbType = readString
+                    Me.str_UsbType = srFm.ReadLine()
 
-                    readString = srFm.ReadLine()
-                    Me.str_UsbSerial = readString
+                    Me.str_UsbSerial = srFm.ReadLine()
 
                 Case Else
                     MsgBox("WARNING!" & vbCr & "BW-ERROR Number 0x0001/001" & vbCr & "READ ERROR", MsgBoxStyle.Information, Datei_Verzeichniss.SoftwareBezeichnung)
@@ -195,7 +182,6 @@ Module Datei_Verzeichniss
         ''' </summary>
         Public Sub InitSchreiben()
             Dim str_Dir As String
-            Dim Schreib_zeile As String
             Dim Schreiber As IO.StreamWriter
 
             If OBJ_ProjVerz.Verzeichniss <> Nothing Then
@@ -212,14 +198,10 @@ Module Datei_Verzeichniss
             End If
 
             ' A field that is Nothing is written as an empty line, so the line count stays fixed.
-            Schreib_zeile = str_DatVersion
-            Schreiber.WriteLine(Schreib_zeile)
-            Schreib_zeile = str_Erstellt
-            Schreiber.WriteLine(Schreib_zeile)
-            Schreib_zeile = str_letzteaenderung
-            Schreiber.WriteLine(Schreib_zeile)
-            Schreib_zeile = str_AnzROW
-            Schreiber.WriteLine(Schreib_zeile)
+            Schreiber.WriteLine(str_DatVersion)
+            Schreiber.WriteLine(str_Erstellt)
+            Schreiber.WriteLine(str_letzteaenderung)
+            Schreiber.WriteLine(str_AnzROW)
 
             ' With an unknown version only the four header lines are written, and the overwritten
             ' file ends there.
