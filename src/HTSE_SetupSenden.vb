@@ -45,12 +45,10 @@ Module HTSE_SetupSenden
         End Sub
 
         Public Function WakeupSenden() As Byte
-            Dim tstG As Byte
 
         End Function
 
         Public Function Setup_Funkkanal() As Byte
-            Dim tstG As Byte
 
         End Function
 

@@ -1,5 +1,3 @@
-Imports System.IO.Ports
-
 Partial Public Class Info
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked

@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.IO.Ports
 Imports System.Threading
 
 Module Serial_Protokoll
